@@ -193,10 +193,9 @@ Module 共用變數模組
         Dim PrintLength As Integer                              '設定列印長度
         Dim StrIndex As Integer                                 '字串索引
         Dim LenCounter As Integer = 0                           '總長度計算
-        Dim i As Integer                                        '計數變數
         PrintLength = LineLength                                '設定計算長度
         StrIndex = 1                                            '設定從第一個字開始
-        For i = 1 To Len(InStr) + 1                             '開始判斷每一個字
+        Do While StrIndex <= Len(InStr)                         '開始判斷每一個字
             NewString = NewString & Mid(InStr, StrIndex, 1)     '取出固定字
             If Asc(Mid(InStr, StrIndex, 1)) < 0 Then            '如果是中文字則加2
                 LenCounter = LenCounter + 2
@@ -206,7 +205,7 @@ Module 共用變數模組
             StrIndex = StrIndex + 1                             '加1個字母
             ' LenCounter is never reset. Line n ends once the running total reaches n *
             ' LineLength, because PrintLength grows by one LineLength per line.
-            If LenCounter < PrintLength Then Continue For       '長度沒超過, 跳過
+            If LenCounter < PrintLength Then Continue Do        '長度沒超過, 跳過
             ' If a two-column character pushes the total past the limit, it is taken back and
             ' starts the next line. Example: LineLength 5 and "ab中中" give "ab中" (4 columns) and
             ' "中", so 2 lines.
@@ -218,7 +217,7 @@ Module 共用變數模組
             PageCount = PageCount + 1                           '頁數加1
             NewString = ""                                      '內容清空
             PrintLength = PrintLength + LineLength              '增加一個行長度
-        Next
+        Loop
         ' A remainder that is only spaces is not counted as a line.
         If Trim(NewString) <> "" Then PageCount = PageCount + 1            '最後一行
         '輸出頁數
@@ -235,10 +234,9 @@ Module 共用變數模組
         Dim PrintLength As Integer                                      '設定列印長度
         Dim StrIndex As Integer                                         '字串索引
         Dim LenCounter As Integer = 0                           '總長度計算
-        Dim i As Integer                                        '計數變數
         PrintLength = LineLength                                        '設定計算長度
         StrIndex = 1                                                    '設定從第一個字開始
-        For i = 1 To Len(InStr) + 1                                     '開始判斷每一個字
+        Do While StrIndex <= Len(InStr)                                 '開始判斷每一個字
             NewString = NewString & Mid(InStr, StrIndex, 1)             '取出固定字
             If Asc(Mid(InStr, StrIndex, 1)) < 0 Then                    '如果是中文字則加2
                 LenCounter = LenCounter + 2
@@ -246,7 +244,7 @@ Module 共用變數模組
                 LenCounter = LenCounter + 1                             '不是的話則相加1
             End If
             StrIndex = StrIndex + 1                                     '加1個字母
-            If LenCounter < PrintLength Then Continue For               '長度沒超過, 跳過
+            If LenCounter < PrintLength Then Continue Do                '長度沒超過, 跳過
             If LenCounter > PrintLength Then                            '當超過固定長度
                 NewString = Mid(NewString, 1, Len(NewString) - 1)       '把最後一個字去掉
                 StrIndex = StrIndex - 1                                 '減掉一個字
@@ -256,7 +254,7 @@ Module 共用變數模組
             If PageCount = GetLine Then GetString = NewString           '儲存要擷取的那一行
             NewString = ""                                              '內容清空
             PrintLength = PrintLength + LineLength                      '增加一個行長度
-        Next
+        Loop
         If Trim(NewString) <> "" Then                                   '最後一行
             PageCount = PageCount + 1                                   '頁數加1
             If PageCount = GetLine Then GetString = NewString           '儲存最後要擷取的那一行

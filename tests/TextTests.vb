@@ -53,4 +53,26 @@ Public Class TextTests
         Assert.Equal("xxxxxxxxxxxxxxxxxx", UrlUnCode("ABCb1x"))
         Assert.Equal(19.0, BinToDec("10011"))
     End Sub
+
+    Private Function 各行(ByVal 文字 As String, ByVal 行長 As Integer) As String
+        各行 = ""
+        For n As Integer = 1 To MathStrLine(文字, 行長)
+            各行 = 各行 & "[" & GetStrLine(文字, 行長, n) & "]"
+        Next
+    End Function
+
+    <Fact>
+    Public Sub 分行時中文字算2欄()
+        Assert.Equal("[地址][:台][北市][中正][區重][慶南][路一][段122][號]", 各行("地址:台北市中正區重慶南路一段122號", 4))
+    End Sub
+
+    <Fact>
+    Public Sub 分行不漏掉最後的字()
+        Assert.Equal("[abcd]", 各行("abcd", 5))
+        Assert.Equal("[ab中]", 各行("ab中", 5))
+        Assert.Equal("[ab中][中]", 各行("ab中中", 5))
+        Assert.Equal("[a中][中中][中中]", 各行("a中中中中中", 4))
+        Assert.Equal("[abcde]", 各行("abcde   ", 5))
+        Assert.Equal("[a][][中]", 各行("a中", 1))
+    End Sub
 End Class
