@@ -416,14 +416,13 @@ Module 共用變數模組
                 If Num <> i And Mid(DN(Num), 1, 1) = "0" And Not Val(DN(Num)) = 0 Then NtToChina = NtToChina + "零"  '當為第二單位且第1個字為0時，變為零
                 For j As Integer = 1 To Len(TNt)
                     If Mid(TNt, j, 1) = "0" Then
-                        ' The tail after digit j decides how a zero is written. DSU(0) is
-                        ' reassigned before each lookup, so a zero prints 零 only when no later
-                        ' zero follows in the group and the group does not end in 0. Example: 1005
-                        ' gives 壹仟零伍.
-                        If InStr(Right(TNt, Len(TNt) - j), "0") > 0 Then             '當第1個字以後還有數字則為零，但不顯示數值
+                        ' DSU(0) is reassigned before each lookup, so a zero prints 零 only when
+                        ' it ends a run of zeros that a digit follows. Example: 1005 gives 壹仟零伍
+                        ' and 1010 gives 壹仟零壹拾.
+                        If Mid(TNt, j + 1, 1) = "0" Then                             '下一個字也是0時不顯示
                             DSU(0) = "" : NtToChina = NtToChina + DSU(Val(Mid(TNt, j, 1)))
                         Else
-                            If Mid(TNt, Len(TNt), 1) = "0" Then
+                            If j = Len(TNt) Then
                                 DSU(0) = "" : NtToChina = NtToChina + DSU(Val(Mid(TNt, j, 1)))  '尾數的0可以跳過
                             Else
                                 DSU(0) = "零" : NtToChina = NtToChina + DSU(Val(Mid(TNt, j, 1)))  '第1個字後為零則顯示零
@@ -433,9 +432,9 @@ Module 共用變數模組
                         NtToChina = NtToChina + DSU(Val(Mid(TNt, j, 1))) + DSD(Len(TNt) - j + 1)        '所有出現數字  加單位
                     End If
                 Next j
-                ' The group word is appended even when the group is all zeros. Example: 10000
-                ' gives 壹萬元整.
-                NtToChina = NtToChina + DS(Num)
+                ' A group that is all zeros gets no group word, but 元 is always appended.
+                ' Example: 10000 gives 壹萬元整.
+                If Num = 1 Or Val(DN(Num)) <> 0 Then NtToChina = NtToChina + DS(Num)
             Next Num
             NtToChina = NtToChina + "整"
         End If

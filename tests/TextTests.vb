@@ -75,4 +75,21 @@ Public Class TextTests
         Assert.Equal("[abcde]", 各行("abcde   ", 5))
         Assert.Equal("[a][][中]", 各行("a中", 1))
     End Sub
+
+    <Fact>
+    Public Sub 金額轉中文大寫()
+        Assert.Equal("壹億貳仟萬零伍佰元整", NtToChina(120000500))
+    End Sub
+
+    <Fact>
+    Public Sub 中文大寫的零與單位()
+        Assert.Equal("零元整", NtToChina(0))
+        Assert.Equal("壹仟零伍元整", NtToChina(1005))
+        Assert.Equal("壹仟壹佰元整", NtToChina(1100))
+        Assert.Equal("壹萬元整", NtToChina(10000))
+        Assert.Equal("貳萬零參佰元整", NtToChina(20300))
+        Assert.Equal("壹億元整", NtToChina(100000000))
+        Assert.Equal("壹仟零壹拾元整", NtToChina(1010))
+        Assert.Equal("壹拾萬壹仟零壹拾元整", NtToChina(101010))
+    End Sub
 End Class
