@@ -2,7 +2,6 @@
 ' System.Data.OleDb is not implemented): only the members that the module and its callers use,
 ' handing the work on to SQLite through Mono.Data.Sqlite. The connection string is SQLite's
 ' ("Data Source=<file>"); unnamed ? parameters bind in the order they were added, as in OLE DB.
-Imports Mono.Data.Sqlite
 
 Public Class OleDbConnection
     Friend ReadOnly Connection As SqliteConnection

@@ -1,14 +1,12 @@
-Imports System.Globalization
-
 '民國日期, 歲次, 生肖與農曆
 Public Class DateTests
     Public Sub New()
-        Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo("zh-TW")
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("zh-TW")
     End Sub
 
     <Fact>
     Public Sub 民國與西元日期互轉()
-        Assert.Equal(Now.ToString("yyyy/MM/dd", CultureInfo.InvariantCulture), TDateToADate(GetNowDate()))
+        Assert.Equal(Now.ToString("yyyy/MM/dd", Globalization.CultureInfo.InvariantCulture), TDateToADate(GetNowDate()))
         Assert.Equal("2005/02/01", TDateToADate("094/02/01"))
         Assert.Equal("094/02/01", ADateToTDate("2005/02/01"))
         Assert.Equal("094/02/01", 日期轉換("94/2/1"))

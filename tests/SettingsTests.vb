@@ -1,5 +1,3 @@
-Imports System.Data.OleDb
-
 '設定資料表: 每個測試開一個新的資料庫檔, 套用 SYSTEM_DATA.sql, 如同程式的呼叫端
 Public Class SettingsTests
     Public Sub New()
