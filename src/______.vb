@@ -207,12 +207,13 @@ Module 共用變數模組
             ' LineLength, because PrintLength grows by one LineLength per line.
             If LenCounter < PrintLength Then Continue Do        '長度沒超過, 跳過
             ' If a two-column character pushes the total past the limit, it is taken back and
-            ' starts the next line. Example: LineLength 5 and "ab中中" give "ab中" (4 columns) and
-            ' "中", so 2 lines.
+            ' starts the next line, and the column left empty still counts as used. Example:
+            ' LineLength 5 and "ab中中" give "ab中" (4 columns) and "中", so 2 lines. On a line with
+            ' nothing else (LineLength 1) the total drops by 2 instead, so the character fits the next.
             If LenCounter > PrintLength Then                    '當超過固定長度
                 NewString = Mid(NewString, 1, Len(NewString) - 1)   '把最後一個字去除
                 StrIndex = StrIndex - 1                         '減掉一個字
-                LenCounter = LenCounter - 2                         '長度減掉2
+                If NewString = "" Then LenCounter = LenCounter - 2 Else LenCounter = PrintLength   '長度補足到行長(行中無字時減掉2)
             End If
             PageCount = PageCount + 1                           '頁數加1
             NewString = ""                                      '內容清空
@@ -248,7 +249,7 @@ Module 共用變數模組
             If LenCounter > PrintLength Then                            '當超過固定長度
                 NewString = Mid(NewString, 1, Len(NewString) - 1)       '把最後一個字去掉
                 StrIndex = StrIndex - 1                                 '減掉一個字
-                LenCounter = LenCounter - 2                             '長度減掉2
+                If NewString = "" Then LenCounter = LenCounter - 2 Else LenCounter = PrintLength   '長度補足到行長(行中無字時減掉2)
             End If
             PageCount = PageCount + 1                                   '頁數加1
             If PageCount = GetLine Then GetString = NewString           '儲存要擷取的那一行
