@@ -453,11 +453,11 @@ Module 共用變數模組
         End If
         Dim twc As New Globalization.TaiwanLunisolarCalendar()                          '建立農曆
         Dim ADate As Date = Now.AddYears(-1)                                            '設定時間
-        Dim TensDigits As String = "甲乙丙丁戊己庚辛壬癸"                               '天干
+        Dim CelestialStem As String = "甲乙丙丁戊己庚辛壬癸"                            '天干
         Dim TerrestrialBranch As String = "子丑寅卯辰巳午未申酉戌亥"                   '地支
-        Dim 天土, 地支, 日, 年, 月, 閏月 As Integer
+        Dim 天干, 地支, 日, 年, 月, 閏月 As Integer
         年 = twc.GetSexagenaryYear(CDate(Format(Val(StrLeft(民國日期, 3)) + 1911, "0000") & StrRight(民國日期, 6)))
-        天土 = twc.GetCelestialStem(年) - 1
+        天干 = twc.GetCelestialStem(年) - 1
         地支 = twc.GetTerrestrialBranch(年) - 1
         月 = twc.GetMonth(ADate)                   '計算陰曆月份
         閏月 = twc.GetLeapMonth(twc.GetYear(ADate))
@@ -470,7 +470,7 @@ Module 共用變數模組
         ' The stem and branch come from the lunisolar year, so a date before the lunar new year
         ' gets the previous year's pair. The 1-based results were reduced by one to index the
         ' strings.
-        Return TensDigits(天土) & TerrestrialBranch(地支)
+        Return CelestialStem(天干) & TerrestrialBranch(地支)
     End Function
 
 
