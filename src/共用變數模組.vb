@@ -349,18 +349,18 @@ Module 共用變數模組
     '日期轉換函數, 傳入094/2/1 傳回 094/02/01
     Function 日期轉換(ByVal 日期 As String) As String
         Dim TmpDate As String = 日期, YearStr As String = "", MonthStr As String = "", DayStr As String = ""
-        Dim SlopPlus As Integer = 0
-        SlopPlus = InStr(TmpDate, "/")
-        YearStr = StrLeft(TmpDate, SlopPlus - 1)
+        Dim SlashPosition As Integer = 0
+        SlashPosition = InStr(TmpDate, "/")
+        YearStr = StrLeft(TmpDate, SlashPosition - 1)
         Dim i As Integer
-        For i = 1 To SlopPlus
+        For i = 1 To SlashPosition
             Mid(TmpDate, i, 1) = " "
         Next
         TmpDate = Trim(TmpDate)
 
-        SlopPlus = InStr(TmpDate, "/")
-        MonthStr = StrLeft(TmpDate, SlopPlus - 1)
-        For i = 1 To SlopPlus
+        SlashPosition = InStr(TmpDate, "/")
+        MonthStr = StrLeft(TmpDate, SlashPosition - 1)
+        For i = 1 To SlashPosition
             Mid(TmpDate, i, 1) = " "
         Next
         TmpDate = Trim(TmpDate)
